@@ -93,7 +93,6 @@ Partial Class MainFORM
         'SerialPort
         '
         Me.SerialPort.Parity = System.IO.Ports.Parity.Even
-        Me.SerialPort.ReceivedBytesThreshold = 10
         '
         'Port_IO_Button
         '

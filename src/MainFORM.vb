@@ -142,7 +142,7 @@ Public Class MainFORM
                 cmbPortName.Items.Add(i)   'usb to serial port 
             Next
 
-            If cmbPortName.FindStringExact(sel_port) > 0 Then
+            If cmbPortName.FindStringExact(sel_port) >= 0 Then
                 cmbPortName.SelectedIndex = cmbPortName.FindStringExact(sel_port)
             ElseIf cmbPortName.Items.Count > 0 Then
                 cmbPortName.SelectedIndex = cmbPortName.Items.Count - 1

@@ -2572,7 +2572,7 @@ Public Class MainFORM
                     strUpdateInfo = ""
 
                     Await Task.Run(Sub()
-                                       Using fs As New System.IO.FileStream("\\203.0.113.6\work\wiki\AsbSetterVer.txt", System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
+                                       Using fs As New System.IO.FileStream(My.Settings.UpdateInfoPath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
                                            Using sr As New System.IO.StreamReader(fs)
                                                strUpdateInfo = sr.ReadToEnd
                                            End Using

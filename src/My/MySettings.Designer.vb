@@ -127,6 +127,15 @@ Namespace My
                 Me("Ful_or_Smp") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("\\203.0.113.6\work\wiki\AsbSetterVer.txt")>  _
+        Public ReadOnly Property UpdateInfoPath() As String
+            Get
+                Return CType(Me("UpdateInfoPath"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

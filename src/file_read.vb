@@ -459,6 +459,7 @@ Public Module file_read
         Else
             MainFORM.GroupBox3.Text = "No5. NVM write"
             MainFORM.IWC.Text = IIf(bunshow, "", "Initialize" & vbLf) & "Write" & vbLf & "Check"
+            MainFORM.GroupBox_No4.Visible = My.Settings.No4_hide_setting
             MainFORM.GroupBox4.Visible = True
         End If
 

@@ -18,8 +18,8 @@ Public Module Ui
     Public ReadOnly Messages As New List(Of String)
     ''' <summary>Buttons to press in the next message boxes; Yes, else OK, when empty.</summary>
     Public ReadOnly Answers As New Queue(Of String)
-    ''' <summary>File name typed into the next save dialog; Nothing cancels it.</summary>
-    Public SaveAs As String
+    ''' <summary>File name typed into the next open or save dialog; Nothing cancels it.</summary>
+    Public FileName As String
 
     Private uiThread As Thread
     Private marshal As Control
@@ -95,7 +95,7 @@ Public Module Ui
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso f.Tag Is Nothing Then
                 f.Tag = "answered"
                 f.BeginInvoke(Sub() AnswerMessage(f))
-            ElseIf f.Visible AndAlso f.Tag Is Nothing AndAlso Buttons(f).Any(Function(b) b.Text = "Save") Then
+            ElseIf f.Visible AndAlso f.Tag Is Nothing AndAlso Buttons(f).Any(Function(b) b.Text = "Save" OrElse b.Text = "Open") Then
                 f.Tag = "answered"
                 f.BeginInvoke(Sub() AnswerSave(f))
             End If
@@ -123,13 +123,14 @@ Public Module Ui
     End Sub
 
     Private Sub AnswerSave(f As Form)
-        If SaveAs Is Nothing Then
+        If FileName Is Nothing Then
             Buttons(f).First(Function(b) b.Text = "Cancel").PerformClick()
             Return
         End If
         Dim name As ComboBox = AllControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-        name.Text = SaveAs
-        Buttons(f).First(Function(b) b.Text = "Save").PerformClick()
+        name.Text = FileName
+        FileName = Nothing
+        Buttons(f).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
     End Sub
 
     Private Function AllControls(c As Control) As IEnumerable(Of Control)
@@ -177,10 +178,12 @@ Public Module Ui
     ''' has learned the board's memories. Runs on the UI thread.
     ''' </summary>
     Public Sub Connect(kind As String, Optional flights As String = Nothing)
-        If Main.SerialPort.IsOpen Then Main.Port_IO_Button.PerformClick()
-        Board(kind, flights)
         If Not Main.Visible Then Main.Show()
         Main.timeout_timer.Interval = 100
+        ' Closed for a few ticks, so the poll forgets the last board as it does after a user's close.
+        If Main.SerialPort.IsOpen Then Main.Port_IO_Button.PerformClick()
+        WaitFor(Function() False, 1)
+        Board(kind, flights)
         Assert.True(WaitFor(Function() Main.cmbPortName.Items.Contains(PortLink)))
         Main.cmbPortName.SelectedItem = PortLink
         Main.Port_IO_Button.PerformClick()
@@ -198,7 +201,7 @@ Public Module Ui
     ''' <summary>Clicks a button and waits until the worker run it queued has ended.</summary>
     Public Sub RunJob(button As Button, Optional seconds As Integer = 60)
         button.PerformClick()
-        Assert.True(WaitFor(Function() Main.Stop_Button.Enabled, 10), "job did not start")
+        Assert.True(WaitFor(Function() Main.Stop_Button.Enabled, 10), "job did not start: " & button.Name & " enabled " & button.Enabled & " visible " & button.Visible)
         Assert.True(WaitFor(Function() Main.Oprat = 0 AndAlso Not Main.BackgroundWorker1.IsBusy AndAlso Not Main.Stop_Button.Enabled, seconds), "job did not end")
     End Sub
 End Module

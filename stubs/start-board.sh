@@ -19,17 +19,17 @@ board_pid=$(sed -n 3p "$BOARD_PIDS" 2>/dev/null || true)
 if [ "${1:-}" = down ]; then kill $line_pids 2>/dev/null || true; rm -f "$BOARD_PIDS"; exit 0; fi
 if [ -z "$line_pids" ] || ! kill -0 $line_pids 2>/dev/null; then
   kill $line_pids 2>/dev/null || true
-  socat pty,raw,echo=0,link="$PORT_LINK" pty,raw,echo=0,link="$BOARD_LINK" 2>/dev/null &
+  socat pty,raw,echo=0,link="$PORT_LINK" pty,raw,echo=0,link="$BOARD_LINK" >/dev/null 2>&1 &
   line_pids=$!
   for _ in $(seq 50); do [ -e "$PORT_LINK" ] && [ -e "$BOARD_LINK" ] && break; sleep 0.1; done
   # Holds the board's end open, so the line stays while no board runs.
-  sleep infinity 3<>"$BOARD_LINK" &
+  sleep infinity 3<>"$BOARD_LINK" >/dev/null 2>&1 &
   line_pids="$line_pids $!"
 fi
 printf '%s\n%s\n' $line_pids > "$BOARD_PIDS"
 [ "${1:-}" = stop ] && exit 0
 exe="$here/board/bin/Debug/net48/Board.exe"
-[ -f "$exe" ] || dotnet build "$here/board/Board.vbproj" -nologo -v q >/dev/null
+[ -f "$exe" ] || dotnet build "$here/board/Board.vbproj" -nologo -v q >/dev/null 2>&1
 rm -f "$BOARD_LOG"
 MONO_CONFIG="$here/mono-pty.config" mono "$exe" "$BOARD_LINK" "$@" > "$BOARD_LOG" 2>&1 &
 echo $! >> "$BOARD_PIDS"

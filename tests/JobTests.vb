@@ -29,8 +29,9 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub File_dialog_loads_the_chosen_file()
+    Public Sub File_dialog_and_drop_load_the_file()
         Dim f As String = WriteFile("dialog.txt", "170020", "02")
+        Dim dropped As String = DataFile("drop.txt", "$FORMAT,170020", "$PROGRE,02", "$WRT", "02,00,01")
         Run(Sub()
                 If Not Main.Visible Then Main.Show()
                 Main.ListView.Items.Clear()
@@ -38,6 +39,11 @@ Public Class JobTests
                 Main.file_select_button.PerformClick()
                 Assert.Equal(f, Main.filename_box.Text)
                 Assert.Equal(6, Main.ListView.Items.Count)
+                Dim data As New DataObject(DataFormats.FileDrop, {dropped})
+                Dim drop As New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+                GetType(Form).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {drop})
+                Assert.Equal(dropped, Main.filename_box.Text)
+                Assert.Equal("0200", Main.ListView.Items(0).Text)
             End Sub)
     End Sub
 

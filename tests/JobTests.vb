@@ -174,20 +174,52 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Stop_cancels_a_running_write()
+    ''' <summary>Starts writing 600 bytes to an EEPROM board, some 10 s of frames, and returns once it runs.</summary>
+    Private Shared Sub StartLongWrite()
         Dim rows = Enumerable.Range(0, 600).Select(Function(a) (a \ 256).ToString("X2") & "," & (a Mod 256).ToString("X2") & ",01")
         Dim f As String = DataFile("long.txt", {"$FORMAT,170020", "$PROGRE,02", "$WRT"}.Concat(rows).ToArray())
+        Connect("eeprom")
+        Load(f)
+        TakeMessages()
+        Main.Start_Button.PerformClick()
+        Assert.True(WaitFor(Function() Main.BackgroundWorker1.IsBusy, 10))
+    End Sub
+
+    <Fact>
+    Public Sub Stop_cancels_a_running_write()
         Run(Sub()
-                Connect("eeprom")
-                Load(f)
-                TakeMessages()
-                Main.Start_Button.PerformClick()
-                Assert.True(WaitFor(Function() Main.BackgroundWorker1.IsBusy, 10))
+                StartLongWrite()
                 WaitFor(Function() False, 1)
                 Main.Stop_Button.PerformClick()
                 Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 20))
                 Assert.Equal({"Canceled"}, TakeMessages())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Naks_outside_the_memory_end_in_the_partial_warnings()
+        Dim f As String = DataFile("outside.txt", "$FORMAT,170020", "$PROGRE,02", "$WRT", "0F,FF,01", "10,00,02")
+        Run(Sub()
+                Connect("eeprom")
+                Load(f)
+                TakeMessages()
+                RunJob(Main.Start_Button)
+                Assert.Equal({"NVM writting is finished, but it's not all correctly!"}, TakeMessages())
+                RunJob(Main.ALL_read_button)
+                Assert.Equal({"All reading is finished, but it's not all correctly!"}, TakeMessages())
+                Assert.Equal("01", Main.ListView.Items(0).SubItems(3).Text)
+                ' A NAK to the byte read (49) is asked again as 4A.
+                Assert.Contains("rx: 04 4A 00 10", BoardLog())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Write_to_a_lost_board_fails_after_its_retries()
+        Run(Sub()
+                StartLongWrite()
+                Board("stop")
+                Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 30))
+                Assert.Equal({"NVM writting is faled!"}, TakeMessages())
             End Sub)
     End Sub
 

@@ -200,6 +200,8 @@ Public Module Ui
 
     ''' <summary>Clicks a button and waits until the worker run it queued has ended.</summary>
     Public Sub RunJob(button As Button, Optional seconds As Integer = 60)
+        ' A click focuses the button, so no text box keeps a blinking caret meanwhile.
+        button.Focus()
         button.PerformClick()
         Assert.True(WaitFor(Function() Main.Stop_Button.Enabled, 10), "job did not start: " & button.Name & " enabled " & button.Enabled & " visible " & button.Visible)
         Assert.True(WaitFor(Function() Main.Oprat = 0 AndAlso Not Main.BackgroundWorker1.IsBusy AndAlso Not Main.Stop_Button.Enabled, seconds), "job did not end")

@@ -116,11 +116,10 @@ Public Class JobTests
     <InlineData("flash", "180014")>
     <InlineData("nvm", "170020")>
     Public Sub Sum_and_crc_checks_compare_with_the_file(kind As String, format As String)
-        ' Bytes 11 22 33 44 at 0100-0103: sum AA, CRC-16/CCITT-FALSE below.
-        Dim crc As Integer = Crc16({&H11, &H22, &H33, &H44})
+        ' Bytes 11 22 33 44 at 0100-0103: sum AA, CRC-16/CCITT (initial FFFF) 59F3.
         Dim good As String = DataFile("sum-" & kind & ".txt", "$FORMAT," & format, "$PROGRE,02", "$WRT",
             "01,00,11", "01,01,22", "01,02,33", "01,03,44", "01,04,Serial_0",
-            "$SUM,0100,0103,00AA", "$CRC,0100,0103," & Hex(crc))
+            "$SUM,0100,0103,00AA", "$CRC,0100,0103,59F3")
         Dim bad As String = DataFile("sumng-" & kind & ".txt", "$FORMAT," & format, "$PROGRE,02", "$WRT",
             "01,00,11", "$SUM,0100,0103,00AB", "$CRC,0100,0103,0001")
         Run(Sub()
@@ -148,17 +147,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    Private Shared Function Crc16(data As Byte()) As Integer
-        Dim crc As Integer = &HFFFF
-        For Each b As Byte In data
-            crc = crc Xor (CInt(b) << 8)
-            For i As Integer = 0 To 7
-                crc = If((crc And &H8000) <> 0, ((crc << 1) Xor &H1021) And &HFFFF, (crc << 1) And &HFFFF)
-            Next
-        Next
-        Return crc
-    End Function
-
     <Fact>
     Public Sub Iwc_initializes_writes_and_checks_in_one_go()
         Dim f As String = DataFile("iwc.txt", "#MODEL M1", "$FORMAT,170020", "$PROGRE,02", "$WRT", "00,10,5A", "00,11,A5", "$SUM,0010,0011,00FF")
@@ -185,14 +173,19 @@ Public Class JobTests
         Assert.True(WaitFor(Function() Main.BackgroundWorker1.IsBusy, 10))
     End Sub
 
+    ''' <summary>Clicks Stop and checks that the running job ends with the Canceled message.</summary>
+    Private Shared Sub StopAndExpectCanceled()
+        Main.Stop_Button.PerformClick()
+        Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 20))
+        Assert.Equal({"Canceled"}, TakeMessages())
+    End Sub
+
     <Fact>
     Public Sub Stop_cancels_a_running_write()
         Run(Sub()
                 StartLongWrite()
                 WaitFor(Function() False, 1)
-                Main.Stop_Button.PerformClick()
-                Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 20))
-                Assert.Equal({"Canceled"}, TakeMessages())
+                StopAndExpectCanceled()
             End Sub)
     End Sub
 
@@ -258,9 +251,7 @@ Public Class JobTests
                 Dim sent = Function() System.Text.RegularExpressions.Regex.Matches(BoardLog(), "rx: 02 4C B1").Count
                 Dim before As Integer = sent()
                 Assert.True(WaitFor(Function() sent() >= before + 3, 20))
-                Main.Stop_Button.PerformClick()
-                Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 20))
-                Assert.Equal({"Canceled"}, TakeMessages())
+                StopAndExpectCanceled()
             End Sub)
     End Sub
 

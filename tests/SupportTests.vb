@@ -18,6 +18,13 @@ Public Class SupportTests
         If target IsNot Nothing Then Support.Combo_Target.SelectedItem = target
     End Sub
 
+    ''' <summary>Reads one address with the support window's Read button and returns the byte shown.</summary>
+    Private Shared Function ReadAddress(addr As String) As String
+        Support.Idv_addr_box.Text = addr
+        Support.individual_Read_button.PerformClick()
+        Return Support.read_data_box.Text
+    End Function
+
     <Theory>
     <InlineData("eeprom", "EEPROM")>
     <InlineData("flash", "FLASH")>
@@ -33,9 +40,7 @@ Public Class SupportTests
                 Support.read_data_box.Text = ""
                 Support.individual_Read_button.PerformClick()
                 Assert.Equal("5A", Support.read_data_box.Text)
-                Support.Idv_addr_box.Text = "0105"
-                Support.individual_Read_button.PerformClick()
-                Assert.Equal("FF", Support.read_data_box.Text)
+                Assert.Equal("FF", ReadAddress("0105"))
             End Sub)
     End Sub
 
@@ -81,15 +86,9 @@ Public Class SupportTests
                     Assert.Equal(c.Item2, Support.name_read_box.Text)
                 Next
                 ' Volt is 10 (2.5 * 100 / 25) at 0020; Mode sets bits 5-4 to 01 and keeps the erased rest.
-                Support.Idv_addr_box.Text = "0020"
-                Support.individual_Read_button.PerformClick()
-                Assert.Equal("0A", Support.read_data_box.Text)
-                Support.Idv_addr_box.Text = "0022"
-                Support.individual_Read_button.PerformClick()
-                Assert.Equal("DF", Support.read_data_box.Text)
-                Support.Idv_addr_box.Text = "0023"
-                Support.individual_Read_button.PerformClick()
-                Assert.Equal("C8", Support.read_data_box.Text)
+                Assert.Equal("0A", ReadAddress("0020"))
+                Assert.Equal("DF", ReadAddress("0022"))
+                Assert.Equal("C8", ReadAddress("0023"))
             End Sub)
     End Sub
 

@@ -103,12 +103,7 @@ Public Module Ui
     End Sub
 
     Private Function Buttons(c As Control) As IEnumerable(Of Button)
-        Dim all As New List(Of Button)
-        For Each child As Control In c.Controls
-            If TypeOf child Is Button Then all.Add(child)
-            all.AddRange(Buttons(child))
-        Next
-        Return all
+        Return AllControls(c).OfType(Of Button)()
     End Function
 
     Private Sub AnswerMessage(f As Form)

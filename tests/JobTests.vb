@@ -79,14 +79,14 @@ Public Class JobTests
                 RunJob(Main.Start_Button)
                 TakeMessages()
                 RunJob(Main.Init_E_button)
-                RunJob(Main.Init_F_button)
-                Assert.Equal(2, TakeMessages().Count(Function(m) m.Contains("Initialization is successed")))
-                RunJob(Main.ALL_read_button)
-                Assert.Equal("11", Main.ListView.Items(0).SubItems(3).Text)
-                RunJob(Main.Init_A_button)
-                Assert.Contains(TakeMessages(), Function(m) m.Contains("OK!!  ALL Initialization is successed!!"))
+                ' An NVM board keeps its EEPROM data in the NVM.
                 RunJob(Main.ALL_read_button)
                 Assert.Equal("FF", Main.ListView.Items(0).SubItems(3).Text)
+                RunJob(Main.Init_F_button)
+                RunJob(Main.Init_A_button)
+                Dim msgs As String() = TakeMessages()
+                Assert.Equal(3, msgs.Count(Function(m) m.Contains("Initialization is successed")))
+                Assert.Contains("OK!!  ALL Initialization is successed!!", msgs)
                 Assert.Contains("rx: 04 4B 04 01", BoardLog())
                 Assert.Contains("rx: 04 4B 04 02", BoardLog())
                 Assert.Contains("rx: 04 4B 04 00", BoardLog())
@@ -116,10 +116,12 @@ Public Class JobTests
     <InlineData("flash", "180014")>
     <InlineData("nvm", "170020")>
     Public Sub Sum_and_crc_checks_compare_with_the_file(kind As String, format As String)
-        ' Bytes 11 22 33 44 at 0100-0103: sum AA, CRC-16/CCITT (initial FFFF) 59F3.
+        ' Bytes 11 22 33 44 at 0100-0103: sum AA, CRC-16/CCITT (initial FFFF) 59F3. Cmd 9 sends no
+        ' range: on the flash board the file's value is the CRC of the whole FLASH, 6834 with these
+        ' bytes alone, so that file has no random serial byte.
         Dim good As String = DataFile("sum-" & kind & ".txt", "$FORMAT," & format, "$PROGRE,02", "$WRT",
-            "01,00,11", "01,01,22", "01,02,33", "01,03,44", "01,04,Serial_0",
-            "$SUM,0100,0103,00AA", "$CRC,0100,0103,59F3")
+            "01,00,11", "01,01,22", "01,02,33", "01,03,44", If(kind = "flash", "#", "01,04,Serial_0"),
+            "$SUM,0100,0103,00AA", "$CRC,0100,0103," & If(kind = "flash", "6834", "59F3"))
         Dim bad As String = DataFile("sumng-" & kind & ".txt", "$FORMAT," & format, "$PROGRE,02", "$WRT",
             "01,00,11", "$SUM,0100,0103,00AB", "$CRC,0100,0103,0001")
         Run(Sub()
@@ -128,17 +130,12 @@ Public Class JobTests
                 RunJob(Main.Start_Button)
                 TakeMessages()
                 RunJob(Main.sum_button)
-                If kind = "eeprom" Then
-                    Assert.StartsWith("OK!!", TakeMessages().Last())
-                Else
-                    TakeMessages()
-                End If
-                If kind <> "flash" Then
-                    RunJob(Main.crc_button)
-                    Dim msg As String = TakeMessages().Last()
-                    Assert.StartsWith("OK!!", msg)
-                    Assert.Contains("serialNo is ", msg)
-                End If
+                ' SUM always sums the EEPROM, which a FLASH write leaves erased.
+                If kind <> "flash" Then Assert.StartsWith("OK!!", TakeMessages().Last())
+                RunJob(Main.crc_button)
+                Dim msg As String = TakeMessages().Last()
+                Assert.StartsWith("OK!!", msg)
+                If kind <> "flash" Then Assert.Contains("serialNo is ", msg)
                 Load(bad)
                 RunJob(Main.sum_button)
                 Assert.StartsWith("NG!!", TakeMessages().Last())

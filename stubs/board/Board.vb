@@ -3,7 +3,9 @@
 ' memories and is not the board's firmware.
 '
 ' Usage: Board.exe <port> <eeprom|flash|nvm> [flight-recorder file]
-'   eeprom: EEPROM only (NAKs FLASH and NVM commands), flash: EEPROM and FLASH, nvm: all three.
+'   eeprom: EEPROM only (NAKs FLASH and NVM commands), flash: EEPROM and FLASH, nvm: FLASH and
+'   NVM, where the EEPROM commands (43, 45, 49/4A, 58, 65, 66) and the NVM-board initialize of the
+'   EEPROM (4B 04) act on the NVM memory, as the program treats an NVM board's EEPROM data as NVM.
 '   The flight-recorder file has one line a sub: list number, sub number, data bytes in hex, e.g.
 '   "1 0 0A0B0C". Lines starting with # are skipped.
 ' Memories: EEPROM 4 KiB, FLASH 64 KiB, NVM 64 KiB, erased to FF.
@@ -34,6 +36,7 @@ Module Board
         End If
         kind = args(1).ToLower()
         Erase_Memory(eeprom) : Erase_Memory(flash) : Erase_Memory(nvm)
+        If kind = "nvm" Then eeprom = nvm
         If args.Length > 2 Then Load_Flights(args(2))
 
         Dim port As New SerialPort(args(0), 9600, Parity.Even, 8, StopBits.One)
@@ -223,7 +226,7 @@ Module Board
             Case &H3    ' CRC of the whole FLASH
                 If Not hasFlash Then Return Nak()
                 Return Reply(Cat({&H4B}, Le(Crc16(flash, 0, flash.Length - 1), 4)))
-            Case &H4    ' NVM-board initialize: 1 EEPROM, 2 EEPROM and FLASH, else all
+            Case &H4    ' NVM-board initialize: 1 EEPROM (the NVM), 2 EEPROM and FLASH, else all
                 If Not hasNvm OrElse f.Length <> 5 Then Return Nak()
                 Erase_Memory(eeprom)
                 If f(3) <> 1 Then Erase_Memory(flash)

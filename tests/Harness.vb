@@ -114,18 +114,33 @@ Public Module Ui
         Dim want As String = If(Answers.Count > 0, Answers.Dequeue(), "Yes")
         Dim b As Button = Buttons(f).FirstOrDefault(Function(x) x.Text.Replace("&", "") = want)
         If b Is Nothing Then b = Buttons(f).First()
-        b.PerformClick()
+        ClickLater(b)
     End Sub
 
     Private Sub AnswerSave(f As Form)
         If FileName Is Nothing Then
-            Buttons(f).First(Function(b) b.Text = "Cancel").PerformClick()
+            ClickLater(Buttons(f).First(Function(b) b.Text = "Cancel"))
             Return
         End If
         Dim name As ComboBox = AllControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
         name.Text = FileName
         FileName = Nothing
-        Buttons(f).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+        ClickLater(Buttons(f).First(Function(b) b.Text = "Save" OrElse b.Text = "Open"))
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a dialog's button as the mouse does: the button takes the focus first, so the caret
+    ''' leaves the name box before the dialog closes, and the click follows as a posted message.
+    ''' </summary>
+    Private Sub ClickLater(b As Button)
+        b.Focus()
+        b.BeginInvoke(New Action(AddressOf b.PerformClick))
+    End Sub
+
+    ''' <summary>Clicks a button as the mouse does: it takes the focus, so no text box keeps a caret.</summary>
+    Public Sub Click(button As Button)
+        button.Focus()
+        button.PerformClick()
     End Sub
 
     Private Function AllControls(c As Control) As IEnumerable(Of Control)
@@ -195,9 +210,7 @@ Public Module Ui
 
     ''' <summary>Clicks a button and waits until the worker run it queued has ended.</summary>
     Public Sub RunJob(button As Button, Optional seconds As Integer = 60)
-        ' A click focuses the button, so no text box keeps a blinking caret meanwhile.
-        button.Focus()
-        button.PerformClick()
+        Click(button)
         Assert.True(WaitFor(Function() Main.Stop_Button.Enabled, 10), "job did not start: " & button.Name & " enabled " & button.Enabled & " visible " & button.Visible)
         Assert.True(WaitFor(Function() Main.Oprat = 0 AndAlso Not Main.BackgroundWorker1.IsBusy AndAlso Not Main.Stop_Button.Enabled, seconds), "job did not end")
     End Sub

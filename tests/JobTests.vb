@@ -166,13 +166,13 @@ Public Class JobTests
         Connect("eeprom")
         Load(f)
         TakeMessages()
-        Main.Start_Button.PerformClick()
+        Click(Main.Start_Button)
         Assert.True(WaitFor(Function() Main.BackgroundWorker1.IsBusy, 10))
     End Sub
 
     ''' <summary>Clicks Stop and checks that the running job ends with the Canceled message.</summary>
     Private Shared Sub StopAndExpectCanceled()
-        Main.Stop_Button.PerformClick()
+        Click(Main.Stop_Button)
         Assert.True(WaitFor(Function() Not Main.Stop_Button.Enabled, 20))
         Assert.Equal({"Canceled"}, TakeMessages())
     End Sub
@@ -243,7 +243,7 @@ Public Class JobTests
                 Connect("nvm")
                 Load(f)
                 TakeMessages()
-                Main.Start_Button.PerformClick()
+                Click(Main.Start_Button)
                 Assert.True(WaitFor(Function() Main.BackgroundWorker1.IsBusy, 10))
                 Dim sent = Function() System.Text.RegularExpressions.Regex.Matches(BoardLog(), "rx: 02 4C B1").Count
                 Dim before As Integer = sent()

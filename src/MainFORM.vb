@@ -227,7 +227,8 @@ Public Class MainFORM
                 SndDat(4) = SrInfo.Adr \ 4 Mod 256
                 SndDat(5) = SrInfo.Adr \ 4 \ 256
                 ReDim Preserve SndDat(5 + SrInfo.SizeTx)
-                Array.Copy(SrInfo.DatTx, 0, SndDat, 6, SrInfo.SizeTx)
+                ' Opr is the offset into DatTx where this frame's data starts, as in Cmd 12.
+                Array.Copy(SrInfo.DatTx, SrInfo.Opr, SndDat, 6, SrInfo.SizeTx)
                 SrInfo.SizeRx = 2
             Case 8
                 ReDim SndDat(6)

@@ -8,6 +8,8 @@ Public Class ProtocolTests
                 Assert.Equal(2, c.SizeRx)
                 c = New ComDat With {.Cmd = 7, .Adr = &H104, .SizeTx = 2, .DatTx = {1, 2}}
                 Assert.Equal(New Byte() {8, &H4B, 1, 0, &H41, 0, 1, 2}, Main.MakeTx(c))
+                c = New ComDat With {.Cmd = 7, .Adr = &H108, .SizeTx = 2, .Opr = 2, .DatTx = {1, 2, 3, 4}}
+                Assert.Equal(New Byte() {8, &H4B, 1, 0, &H42, 0, 3, 4}, Main.MakeTx(c))
                 c = New ComDat With {.Cmd = 12, .Adr = &H300, .SizeTx = 2, .Opr = 1, .DatTx = {9, 8, 7}}
                 Assert.Equal(New Byte() {7, &H4B, 6, 0, 3, 8, 7}, Main.MakeTx(c))
                 c = New ComDat With {.Cmd = 13, .Adr = &H300, .SizeTx = 16}

@@ -391,10 +391,11 @@ Public Class SupportFORM
                 .vmax = CInt("&H" & Mid(.mag, 2)) / vb_step
                 .vstep = vb_step
             Else
-                If Microsoft.VisualBasic.Left(.mag, 1) = "/" And .mold <> Enmold.D06 Then
+                If .mold <> Enmold.D06 Then
                     ' The reciprocal of the divisor is scanned as text. For /4 it is "0.25",
                     ' giving step 25 and two decimals, so a raw count is shown as raw * 25 / 100.
-                    bin1 = 1 / CDbl(Mid(.mag, 2))
+                    ' Without a divisor it is "1", giving step 1 and no decimals.
+                    bin1 = 1 / If(Microsoft.VisualBasic.Left(.mag, 1) = "/", CDbl(Mid(.mag, 2)), 1)
                     For i = 1 To Math.Min(bin1.Length, 9)
                         If dot_flag Then lst_unity += 1
                         If Mid(bin1, i, 1) = "." Then
@@ -409,8 +410,9 @@ Public Class SupportFORM
                         If dot_flag And lst_unity_max > 2 Then Exit For
                     Next
                     ' The scanned digits are kept without the point, so "0.1" for /10 gives step 1
-                    ' with one decimal place.
-                    vb_step = Microsoft.VisualBasic.Left(bin1, i).Replace(".", "")
+                    ' with one decimal place. A loop that ran to its end leaves i one past the
+                    ' ninth character.
+                    vb_step = Microsoft.VisualBasic.Left(bin1, Math.Min(i, 9)).Replace(".", "")
                     .vstep = vb_step
                     .vlog = lst_unity
                     ' These are raw integer limits of the stored type. For unsigned types vmin is
@@ -433,8 +435,7 @@ Public Class SupportFORM
                             .vmin = -2147483648
                     End Select
                 Else
-                    ' Single values with a divisor, and any other entry, keep a step of 1 and no
-                    ' computed range.
+                    ' Single values keep a step of 1 and no computed range.
                     .vstep = 1
                 End If
             End If
@@ -471,7 +472,8 @@ Public Class SupportFORM
         Dim Serial_Result As Boolean = False
 
         Dim st_name_data As file_read.st_name_link_data
-        Dim ix As Integer = Array.IndexOf(MainFORM.gs_file_data.name_data, Idv_name_box.Text)
+        ' With no constant list loaded the name is not found either.
+        Dim ix As Integer = If(MainFORM.gs_file_data.name_data Is Nothing, -1, Array.IndexOf(MainFORM.gs_file_data.name_data, Idv_name_box.Text))
         If ix >= 0 Then
             ' A vstep of zero marks an entry whose scaling has not been computed yet.
             If MainFORM.gs_file_data.name_link_data(ix).vstep = 0 Then Call Make_name_calc_info(ix)
@@ -619,6 +621,8 @@ Public Class SupportFORM
             ix = Array.IndexOf(MainFORM.gs_file_data.name_data, Idv_name_box.Text)
         Catch ex As Exception
             MsgBox("Constant name is disavailable", MsgBoxStyle.Critical)
+            MainFORM.timeout_timer.Enabled = True
+            Return
         End Try
         If ix >= 0 Then
 
@@ -642,8 +646,8 @@ Public Class SupportFORM
             With MainFORM.gs_file_data.name_link_data(ix)
                 If Microsoft.VisualBasic.Left(.mag, 1) = "/" And .mold <> Enmold.D06 Then
                     ' The value must be an exact multiple of the step. With /4, 2.6 gives 10.4
-                    ' steps and is refused.
-                    If CDbl(name_write_box.Text) * 10 ^ .vlog / .vstep <> Int(CDbl(name_write_box.Text) * 10 ^ .vlog / .vstep) Then
+                    ' steps and is refused. Decimal keeps 1.1 with /100 at exactly 110 steps.
+                    If CDec(name_write_box.Text) * CDec(10 ^ .vlog) / .vstep <> Int(CDec(name_write_box.Text) * CDec(10 ^ .vlog) / .vstep) Then
                         MsgBox("Input value must be " & .vstep / 10 ^ .vlog & " step", MsgBoxStyle.Critical)
                         MainFORM.timeout_timer.Enabled = True
                         Return
@@ -666,8 +670,8 @@ Public Class SupportFORM
                     tmp_lng = CDbl(name_write_box.Text) * .vstep
 
                 Else '＊＊＊2進数未使用
-                    ' Make_name_calc_info gives vmax a positive value for divided integer types.
-                    ' When it stays zero the value is handled as a single.
+                    ' Make_name_calc_info gives vmax a positive value for integer types. When it
+                    ' stays zero the value is handled as a single.
                     If .vmax > 0 Then '＊＊＊除算使用
                         If CDbl(name_write_box.Text) * 10 ^ .vlog / .vstep < .vmin Or CDbl(name_write_box.Text) * 10 ^ .vlog / .vstep > .vmax Then
                             MsgBox("Input value must be " & .vmin * .vstep / 10 ^ .vlog & " ～ " & .vmax * .vstep / 10 ^ .vlog, MsgBoxStyle.Critical)

@@ -5,7 +5,8 @@ Public Class SupportTests
     Private Shared Function NamesFile() As String
         Return DataFile("names.txt", "$FORMAT,170020", "$PROGRE,02", "$WRT", "00,20,01", "00,21,02",
             "#Address32:", "#<UINT16 /4> :Volt", "#Address34:", "#<UINT8 &30> :Mode",
-            "#Address35:", "#<INT8 /1> :Offset", "#Address36:", "#<FLOAT32 x1> :Gain")
+            "#Address35:", "#<INT8 /1> :Offset", "#Address36:", "#<FLOAT32 x1> :Gain",
+            "#Address40:", "#<UINT16 x10> :Speed", "#Address42:", "#<UINT16 /100> :Cent", "#Address44:", "#<UINT8 /3> :Third")
     End Function
 
     ''' <summary>Connects, loads the file and opens the support window on the first target.</summary>
@@ -77,7 +78,7 @@ Public Class SupportTests
     Public Sub Named_constants_write_and_read_back(kind As String, target As String)
         Run(Sub()
                 Open(kind, target)
-                For Each c In {("Volt", "2.5"), ("Mode", "1"), ("Offset", "-56"), ("Gain", "1.5")}
+                For Each c In {("Volt", "2.5"), ("Mode", "1"), ("Offset", "-56"), ("Gain", "1.5"), ("Speed", "300"), ("Cent", "1.1")}
                     Support.Idv_name_box.Text = c.Item1
                     Support.name_write_box.Text = c.Item2
                     TakeMessages()
@@ -89,6 +90,7 @@ Public Class SupportTests
                 Assert.Equal("0A", ReadAddress("0020"))
                 Assert.Equal("DF", ReadAddress("0022"))
                 Assert.Equal("C8", ReadAddress("0023"))
+                Assert.Equal({"2C", "6E"}, {ReadAddress("0028"), ReadAddress("002A")})
             End Sub)
     End Sub
 
@@ -105,9 +107,17 @@ Public Class SupportTests
                 Support.name_write_button.PerformClick()
                 Support.name_write_box.Text = "1.5"
                 Support.name_write_button.PerformClick()
+                Support.Idv_name_box.Text = "Third"
+                Support.name_write_box.Text = "1"
+                Support.name_write_button.PerformClick()
                 Support.Idv_name_box.Text = "Nothing"
                 Support.name_write_button.PerformClick()
+                ' As at the start, before any file gives a constant list.
+                Main.gs_file_data = Nothing
+                Support.name_write_button.PerformClick()
+                Support.name_read_button.PerformClick()
                 Assert.Equal({"Input value must be 0.25 step", "Input value must be 0 ～ 3", "Input value must be integer",
+                              "Input value must be 0.3333333 step", "Constant name is disavailable", "Constant name is disavailable",
                               "Constant name is disavailable"}, TakeMessages())
             End Sub)
     End Sub

@@ -1621,10 +1621,10 @@ Public Class MainFORM
         SupportFORM.Hide()
 
         SupportFORM.Combo_Disp.SelectedIndex = My.Settings.Dec_or_Hex
-        ' The saved addresses are shown padded to 4 digits, in decimal or hex according to
-        ' Dec_or_Hex.
-        SupportFORM.select_read_st_addr_box.Text = Strings.Right("000" & IIf(My.Settings.Dec_or_Hex = 0, My.Settings.Select_Adr_Begin, Hex(My.Settings.Select_Adr_Begin)), 4)
-        SupportFORM.select_read_en_addr_box.Text = Strings.Right("000" & IIf(My.Settings.Dec_or_Hex = 0, My.Settings.Select_Adr_End, Hex(My.Settings.Select_Adr_End)), 4)
+        ' The saved addresses are shown padded to at least 4 digits, in decimal or hex according
+        ' to Dec_or_Hex.
+        SupportFORM.select_read_st_addr_box.Text = CStr(IIf(My.Settings.Dec_or_Hex = 0, My.Settings.Select_Adr_Begin, Hex(My.Settings.Select_Adr_Begin))).PadLeft(4, "0"c)
+        SupportFORM.select_read_en_addr_box.Text = CStr(IIf(My.Settings.Dec_or_Hex = 0, My.Settings.Select_Adr_End, Hex(My.Settings.Select_Adr_End))).PadLeft(4, "0"c)
         SupportFORM.ComboSet(My.Settings.TrgMem_G)
 
         Try
@@ -1693,8 +1693,9 @@ Public Class MainFORM
             Dim window_addr As String
 
             If My.Settings.Dec_or_Hex = 0 Then
-                ' Row text is hex, and decimal display converts it, e.g. "01A0" gives "0416".
-                window_addr = Strings.Right("0000" & CInt("&H" & ListView.SelectedItems(0).Text), 4).ToUpper
+                ' Row text is hex, and decimal display converts it, e.g. "01A0" gives "0416" and
+                ' "2710" gives "10000".
+                window_addr = Format(CInt("&H" & ListView.SelectedItems(0).Text), "0000")
             Else
                 window_addr = ListView.SelectedItems(0).Text
             End If

@@ -118,8 +118,8 @@ Public Class SupportFORM
     Private Sub Addr_Enter(sender As Object, e As KeyPressEventArgs) Handles Idv_addr_box.KeyPress
         If e.KeyChar = ChrW(Keys.Enter) Then
             e.KeyChar = Chr(0) 'デフォルトのビープ音を消す
-            ' Pads to four digits, so 12 becomes 0012.
-            Idv_addr_box.Text = Microsoft.VisualBasic.Right("0000" & Idv_addr_box.Text, 4).ToUpper
+            ' Pads to four digits, so 12 becomes 0012; a longer decimal address stays whole.
+            Idv_addr_box.Text = Idv_addr_box.Text.PadLeft(4, "0"c).ToUpper
             If MainFORM.SerialPort.IsOpen = True And MainFORM.line_connecting = True Then
                 Read_Memory_Addr()
             End If
@@ -206,7 +206,7 @@ Public Class SupportFORM
 
 
     Private Sub Idv_addr_box_Leave(sender As Object, e As EventArgs) Handles Idv_addr_box.Leave
-        Idv_addr_box.Text = Microsoft.VisualBasic.Right("0000" & Idv_addr_box.Text, 4).ToUpper
+        Idv_addr_box.Text = Idv_addr_box.Text.PadLeft(4, "0"c).ToUpper
     End Sub
     Private Sub Idv_addr_box_MouseWheel(sender As Object, e As MouseEventArgs) Handles Idv_addr_box.MouseWheel
         Dim ed As Integer
@@ -245,11 +245,11 @@ Public Class SupportFORM
         ' The setting is stored as a number. Hex text is parsed, and decimal text is converted on
         ' assignment. A setting of 0 means DEC.
         My.Settings.Select_Adr_Begin = IIf(My.Settings.Dec_or_Hex = 0, select_read_st_addr_box.Text, CInt("&H" & select_read_st_addr_box.Text))
-        select_read_st_addr_box.Text = Microsoft.VisualBasic.Right("0000" & select_read_st_addr_box.Text, 4).ToUpper
+        select_read_st_addr_box.Text = select_read_st_addr_box.Text.PadLeft(4, "0"c).ToUpper
     End Sub
     Private Sub select_read_en_addr_box_Leave(sender As Object, e As EventArgs) Handles select_read_en_addr_box.Leave
         My.Settings.Select_Adr_End = IIf(My.Settings.Dec_or_Hex = 0, select_read_en_addr_box.Text, CInt("&H" & select_read_en_addr_box.Text))
-        select_read_en_addr_box.Text = Microsoft.VisualBasic.Right("0000" & select_read_en_addr_box.Text, 4).ToUpper
+        select_read_en_addr_box.Text = select_read_en_addr_box.Text.PadLeft(4, "0"c).ToUpper
     End Sub
 
     Private Sub Hex_box_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Idv_addr_box.KeyPress, write_data_box.KeyPress
@@ -352,10 +352,11 @@ Public Class SupportFORM
         ' DEC is the first item, so an index of 0 means decimal.
         My.Settings.Dec_or_Hex = Combo_Disp.SelectedIndex
         If Combo_Disp.SelectedItem = "DEC" Then
-            ' The boxes hold hex text here and are rewritten as four decimal digits.
-            Idv_addr_box.Text = Microsoft.VisualBasic.Right("0000" & CInt("&H" & Idv_addr_box.Text), 4).ToUpper
-            select_read_st_addr_box.Text = Microsoft.VisualBasic.Right("0000" & CInt("&H" & select_read_st_addr_box.Text), 4).ToUpper
-            select_read_en_addr_box.Text = Microsoft.VisualBasic.Right("0000" & CInt("&H" & select_read_en_addr_box.Text), 4).ToUpper
+            ' The boxes hold hex text here and are rewritten as at least four decimal digits, so
+            ' an address above 270F hex keeps its fifth digit.
+            Idv_addr_box.Text = Format(CInt("&H" & Idv_addr_box.Text), "0000")
+            select_read_st_addr_box.Text = Format(CInt("&H" & select_read_st_addr_box.Text), "0000")
+            select_read_en_addr_box.Text = Format(CInt("&H" & select_read_en_addr_box.Text), "0000")
         Else
             Try
                 ' Conversion stops at the first box whose text is not a decimal number, and the

@@ -62,10 +62,11 @@ Public Class SupportTests
                 Open("eeprom")
                 Support.Idv_addr_box.Text = "0100"
                 Support.select_read_st_addr_box.Text = "0010"
+                Support.select_read_en_addr_box.Text = "2710"
                 Support.Combo_Disp.SelectedIndex = 0
                 Support.GetType().GetMethod("Combo_Disp_SelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Support, {Support.Combo_Disp, EventArgs.Empty})
                 Assert.Equal(0, Settings.Default.Dec_or_Hex)
-                Assert.Equal({"0256", "0016"}, {Support.Idv_addr_box.Text, Support.select_read_st_addr_box.Text})
+                Assert.Equal({"0256", "0016", "10000"}, {Support.Idv_addr_box.Text, Support.select_read_st_addr_box.Text, Support.select_read_en_addr_box.Text})
                 Support.individual_Read_button.PerformClick()
                 Assert.Contains("rx: 04 49 00 01", BoardLog())
             End Sub)

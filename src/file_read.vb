@@ -263,14 +263,13 @@ Public Module file_read
 
                     ElseIf line_buff.IndexOf("$SUM") >= 0 Then
                         ' Skipped for code 1. Example '$SUM,0000,0FFF,1234'; start and end must
-                        ' fit in 16 bits and the value must not read as negative, or the
-                        ' assignment throws.
+                        ' fit in 16 bits and the value in 32, or the assignment throws.
                         If sFle > 1 Then
                             narr = line_buff.Split(",")
                             If narr.Length = 4 Then
                                 st_sumdata(sum_indx).addr_start = CInt("&H" & narr(1))
                                 st_sumdata(sum_indx).addr_end = CInt("&H" & narr(2))
-                                st_sumdata(sum_indx).main_Data = CInt("&H" & narr(3))
+                                st_sumdata(sum_indx).main_Data = CUInt("&H" & narr(3))
                                 sum_indx = sum_indx + 1
                             Else
                                 MsgBox("Format of the $SUM line in file data is invalid.")
@@ -282,7 +281,7 @@ Public Module file_read
                         If narr.Length = 4 Then
                             st_crcdata(crc_indx).addr_start = CInt("&H" & narr(1))
                             st_crcdata(crc_indx).addr_end = CInt("&H" & narr(2))
-                            st_crcdata(crc_indx).main_Data = CInt("&H" & narr(3))
+                            st_crcdata(crc_indx).main_Data = CUInt("&H" & narr(3))
                             crc_indx = crc_indx + 1
                         Else
                             MsgBox("Format of the $CRC line in file data is invalid.")
@@ -554,6 +553,7 @@ Public Module file_read
 
                         ElseIf buff = "$WRT" And fLEdy = 0 Then
                             ' A bare $WRT before any $TIMER marks the file unsupported.
+                            sr.Close()
                             Return 0  '現状はサポート外
                         End If
                     End If

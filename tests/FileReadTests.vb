@@ -7,7 +7,7 @@ Public Class FileReadTests
         Dim f As String = DataFile("f170020.txt",
             "#MODEL TestModel", "#DATE:2026/12/01", "$FORMAT,170020", "$PROGRE,02", "$WRT",
             "01,00,AA", "01,01,Serial_0", "01,02,BB,0F",
-            "$SUM,0100,0102,1234", "$CRC,0100,0102,ABCD",
+            "$SUM,0100,0102,1234", "$CRC,0100,0102,ABCD", "$SUM,0100,0102,80000001", "$CRC,0100,0102,8000ABCD",
             "#Address16:", "#<UINT16 x10> :Speed", "#Address18:", "#<INT8 &H30> :Mode",
             "#ADDR_OF_CAPACITY:0200", "#Regist Capa List;1F;64K", "#Regist Capa List;3F;128K")
         Run(Sub()
@@ -22,6 +22,7 @@ Public Class FileReadTests
                 Assert.Equal({&H100US, &H102US}, {d.check_sum_data(0).addr_start, d.check_sum_data(0).addr_end})
                 Assert.Equal(&H1234UI, d.check_sum_data(0).main_Data)
                 Assert.Equal(&HABCDUI, d.crc_data(0).main_Data)
+                Assert.Equal({&H80000001UI, &H8000ABCDUI}, {d.check_sum_data(1).main_Data, d.crc_data(1).main_Data})
                 Assert.Equal({"Speed", "Mode"}, d.name_data)
                 Assert.Equal({16, 18}, d.name_link_data.Select(Function(n) n.addr))
                 Assert.Equal({"x10", "&H30"}, d.name_link_data.Select(Function(n) n.mag))

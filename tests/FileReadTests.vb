@@ -64,6 +64,9 @@ Public Class FileReadTests
                 Assert.Equal("No5. Command Scenario", Main.GroupBox3.Text)
                 Assert.Equal("0256", Main.gs_file_data.command_data(0))
                 Assert.Equal({"0001", "FFFF"}, Main.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Settings.Default.No4_hide_setting = True
+                Load(DataFile("after.txt", "$FORMAT,170020", "$PROGRE,01", "00,10,01"))
+                Assert.True(Main.GroupBox_No4.Visible)
             End Sub)
     End Sub
 

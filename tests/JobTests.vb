@@ -67,6 +67,11 @@ Public Class JobTests
                 Board("stop")
                 Assert.True(WaitFor(Function() Main.connect_label.Text = "Line is not connecting", 10))
                 Assert.False(Main.Start_Button.Enabled)
+                ' The port list keeps its first entry selected while the port is closed.
+                button_control.portclose()
+                Main.cmbPortName.SelectedIndex = 0
+                WaitFor(Function() False, 1)
+                Assert.Equal(0, Main.cmbPortName.SelectedIndex)
             End Sub)
     End Sub
 

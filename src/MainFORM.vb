@@ -478,17 +478,12 @@ Public Class MainFORM
     ''' </summary>
     Public Function Serial_send(inputdata() As Byte, SrInfo As ComDat, Optional logdataview As Boolean = True, Optional progress_form_view As Boolean = False) As st_rcv_data
         Dim SndDat() As Byte
-        Dim BufOrg() As Byte
-        Dim BufReq As Integer 'Requied Bytes in DataBuffer
         Dim Buftemp() As Byte
         Dim i As Integer
-        Dim j As Integer
 
-        Dim count As Integer = 0
         Const fifo_delay As Integer = 65
         Const loop_delay As Integer = 2
 
-        Dim buf_count_old As Integer = 0
         Dim same_count As Integer = 0
         Dim br2rcv As st_rcv_data
 
@@ -1219,7 +1214,6 @@ Public Class MainFORM
         Dim byte_data() As Byte
         Dim Retd As st_rcv_data
 
-        Dim df As Boolean = True
         Dim i As Integer
         Dim sucs As Boolean = True
         Dim com_setd As New ComDat With {.Retry = 2}
@@ -1454,7 +1448,6 @@ Public Class MainFORM
         Dim data_display As String = ""
         Dim succussed As Integer
 
-        Dim time_start As Date
         Dim retry_count As Integer
         Dim read_serialNo As String
 
@@ -1473,8 +1466,6 @@ Public Class MainFORM
                 Crc_Check = SucsFlag
                 Exit Function
             End If
-
-            time_start = Now
 
             Thread.Sleep(800)   'wait for CRC calcuration (800 msec)
         End If
@@ -1724,7 +1715,6 @@ Public Class MainFORM
         Dim SucsFlag As Boolean = False
         Dim init_pcess As Integer = 100
         Dim Retd As st_rcv_data
-        Dim doinit As Boolean = False
 
         progress_form.Show()
         progress_form.ProgressBar1.Minimum = 0
@@ -2285,7 +2275,6 @@ Public Class MainFORM
         Dim num_c As Integer
         Dim ListView_No As Integer
         Dim rcv_count As Long
-        Dim Retd As st_rcv_data
         Dim byte_data() As Byte
         Dim com_setd As New ComDat
 
@@ -2333,7 +2322,6 @@ Public Class MainFORM
                         Serial_send(byte_data, com_setd)
 
                         rcv_count = CLng("&H" & ListView.Items(ListView_No).SubItems(2).Text)
-                        Dim start_time As Date = Now
                     Catch ex As Exception
 
                     End Try

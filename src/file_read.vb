@@ -95,7 +95,6 @@ Public Module file_read
         SupportFORM.Idv_name_box.Text = ""
         SupportFORM.name_write_button.Enabled = False
         SupportFORM.name_read_button.Enabled = False
-        Dim listi_tem As New ListViewItem
 
         Dim narr() As String
         Dim sFle As Integer

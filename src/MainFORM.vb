@@ -110,8 +110,8 @@ Public Class MainFORM
         Dim arr As String() = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
 
         ' Only the first dropped path is used.
-        If Baudrates.Enabled = True And IO.File.Exists(arr(0).ToString) Then
-            filename_box.Text = arr(0).ToString
+        If Baudrates.Enabled = True And IO.File.Exists(arr(0)) Then
+            filename_box.Text = arr(0)
             gs_file_data = file_read.file_reader(filename_box.Text)
 
             button_control.renew_serial_communication_buttons(False)
@@ -406,7 +406,6 @@ Public Class MainFORM
     ''' noted.
     ''' </summary>
     Public Sub ResultRx(RcvDat As st_rcv_data, SrInfo As ComDat)
-        Dim WkStr As String
         Select Case SrInfo.Cmd
             Case 3
                 SrInfo.Fdb = RcvDat.data(1)
@@ -456,15 +455,12 @@ Public Class MainFORM
             Case 22
                 ' The four bytes are printed most significant first, e.g. 78 56 34 12 gives
                 ' "12345678".
-                WkStr = Strings.Right("00" & Hex(RcvDat.data(4)), 2) & Strings.Right("00" & Hex(RcvDat.data(3)), 2) & Strings.Right("00" & Hex(RcvDat.data(2)), 2) & Strings.Right("00" & Hex(RcvDat.data(1)), 2)
-                SrInfo.Info = WkStr
+                SrInfo.Info = Strings.Right("00" & Hex(RcvDat.data(4)), 2) & Strings.Right("00" & Hex(RcvDat.data(3)), 2) & Strings.Right("00" & Hex(RcvDat.data(2)), 2) & Strings.Right("00" & Hex(RcvDat.data(1)), 2)
             Case 23
                 ' The version is printed in decimal, padded to three digits, e.g. 5 gives "_V005".
-                WkStr = "_V" & Strings.Right("000" & (RcvDat.data(7) * 256 + RcvDat.data(6)), 3)
-                SrInfo.Info = WkStr
+                SrInfo.Info = "_V" & Strings.Right("000" & (RcvDat.data(7) * 256 + RcvDat.data(6)), 3)
             Case 24
-                WkStr = Strings.Right("00" & Hex(RcvDat.data(2)), 2) & Strings.Right("00" & Hex(RcvDat.data(1)), 2)
-                SrInfo.Info = WkStr
+                SrInfo.Info = Strings.Right("00" & Hex(RcvDat.data(2)), 2) & Strings.Right("00" & Hex(RcvDat.data(1)), 2)
             Case 25
                 ReDim SrInfo.DatRx(15)
                 Array.Copy(RcvDat.data, 1, SrInfo.DatRx, 0, 16)
@@ -597,7 +593,6 @@ Public Class MainFORM
     ''' until the text is added. This lets the worker thread log as well.
     ''' </summary>
     Public Sub write_logdata(logdata() As Byte, data_length As Integer, mode As String)
-        Dim data_tmp As String
         Dim nDelegate As New DisplayTextDelegate(AddressOf DisplayText)
         Dim strMsg As String = ""
 
@@ -608,8 +603,7 @@ Public Class MainFORM
         End If
 
         For i As Integer = 0 To data_length - 1
-            data_tmp = "00" + Hex(logdata(i))
-            strMsg += Strings.Right(data_tmp, 2)
+            strMsg += Strings.Right("00" & Hex(logdata(i)), 2)
 
             If i <> data_length - 1 Then
                 strMsg += ", "
@@ -2374,8 +2368,7 @@ Public Class MainFORM
         timeout_status = 0
 
         Dim byte_length As Integer
-        Dim int_str As String = input_str
-        byte_length = int_str.Length \ 2
+        byte_length = input_str.Length \ 2
 
         Dim i As Integer
         Dim j As Integer
@@ -2389,7 +2382,7 @@ Public Class MainFORM
         ReDim SndDat(byte_length)
         For i = 1 To byte_length
             Try
-                int_32 = Convert.ToInt32((int_str.Substring(i * 2 - 2, 2)), 16)
+                int_32 = Convert.ToInt32(input_str.Substring(i * 2 - 2, 2), 16)
                 SndDat(i - 1) = int_32
                 BCC += int_32
             Catch ex As FormatException

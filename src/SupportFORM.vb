@@ -519,7 +519,7 @@ Public Class SupportFORM
                     Return Serial_Result
                 Else
                     MainFORM.ResultRx(st_rcv, cData)
-                    For j = CLng(0) To cData.DatRx.Length - 1
+                    For j = 0 To cData.DatRx.Length - 1
                         read_data_temp(i + j) = cData.DatRx(j)
                     Next
                 End If
@@ -541,15 +541,15 @@ Public Class SupportFORM
                                                         read_data_whole(0) - 256,
                                                         read_data_whole(0))
                 Case Enmold.D02
-                    name_read_box.Text = CType(BitConverter.ToUInt16(read_data_whole, 0), UInt32).ToString
+                    name_read_box.Text = BitConverter.ToUInt16(read_data_whole, 0).ToString
                 Case Enmold.D03
-                    name_read_box.Text = CType(BitConverter.ToInt16(read_data_whole, 0), Int32).ToString
+                    name_read_box.Text = BitConverter.ToInt16(read_data_whole, 0).ToString
                 Case Enmold.D04
-                    name_read_box.Text = CType(BitConverter.ToUInt32(read_data_whole, 0), UInt32).ToString
+                    name_read_box.Text = BitConverter.ToUInt32(read_data_whole, 0).ToString
                 Case Enmold.D05
-                    name_read_box.Text = CType(BitConverter.ToInt32(read_data_whole, 0), Int32).ToString
+                    name_read_box.Text = BitConverter.ToInt32(read_data_whole, 0).ToString
                 Case Enmold.D06
-                    name_read_box.Text = CType(BitConverter.ToSingle(read_data_whole, 0), Single).ToString
+                    name_read_box.Text = BitConverter.ToSingle(read_data_whole, 0).ToString
                 Case Else
                     name_read_box.Text = read_data_whole(0).ToString
             End Select

@@ -1080,14 +1080,14 @@ Public Class MainFORM
         Simple_Status.Text = "Writing..."
 
         Select Case file_read.nvm_type
-            Case 1
-                com_setd.Cmd = 1    'by byte
+            Case MT.EEPROM
+                com_setd.Cmd = Cmmd.WeEp    'by byte
                 buffer_size = 1
-            Case 2
-                com_setd.Cmd = 7    'by block (64)
+            Case MT.FLASH
+                com_setd.Cmd = Cmmd.WeFl    'by block (64)
                 buffer_size = 64
             Case Else
-                com_setd.Cmd = 12   'by block (64)
+                com_setd.Cmd = Cmmd.WeCa   'by block (64)
                 buffer_size = 64
         End Select
         ReDim data_array(buffer_size - 1)
@@ -1229,14 +1229,14 @@ Public Class MainFORM
             Simple_Status.Text = "Checking..."
 
             Select Case file_read.nvm_type
-                Case 1
-                    com_setd.Cmd = 4    'by byte
+                Case MT.EEPROM
+                    com_setd.Cmd = Cmmd.ReEp    'by byte
                     buffer_size = 1
-                Case 2
-                    com_setd.Cmd = 8   'by block (64)
+                Case MT.FLASH
+                    com_setd.Cmd = Cmmd.ReFl   'by block (64)
                     buffer_size = 64
                 Case Else
-                    com_setd.Cmd = 13   'by block (64)
+                    com_setd.Cmd = Cmmd.ReCa   'by block (64)
                     buffer_size = 64
             End Select
             progress_form.ProgressBar1.Minimum = 0
@@ -1290,7 +1290,7 @@ Public Class MainFORM
                                         j = 4
                                     End If
                                     Continue Do
-                                ElseIf com_setd.Cmd = 4 Then
+                                ElseIf com_setd.Cmd = Cmmd.ReEp Then
                                     buf_read_loop = True
                                     com_setd.Cmd = 5
                                 Else
@@ -1447,9 +1447,9 @@ Public Class MainFORM
 
         Simple_Status.Text = "Checking..."
 
-        ' For nvm_type 3, command 14 is sent first and the board gets 800 ms before CRCs are
+        ' For NVM, command 14 is sent first and the board gets 800 ms before CRCs are
         ' requested.
-        If file_read.nvm_type = 3 Then
+        If file_read.nvm_type = MT.NVM Then
             com_setd.Cmd = 14                            'NVM check
             byte_data = MakeTx(com_setd)
             Retd = Serial_send(byte_data, com_setd, True)
@@ -1465,9 +1465,9 @@ Public Class MainFORM
         End If
 
         Select Case file_read.nvm_type
-            Case 1
+            Case MT.EEPROM
                 com_setd.Cmd = 27 'CRC16 eeprom
-            Case 2
+            Case MT.FLASH
                 com_setd.Cmd = 9 'CRC16 flash
             Case Else
                 com_setd.Cmd = 15 'CRC16 nvm
@@ -1554,16 +1554,16 @@ Public Class MainFORM
         Dim comp_char As String
 
         Select Case file_read.nvm_type
-            Case 1
-                com_setd.Cmd = 4    'by byte
+            Case MT.EEPROM
+                com_setd.Cmd = Cmmd.ReEp    'by byte
                 com_setd.SizeTx = 1
-            Case 2
-                com_setd.Cmd = 8   'by block (64)
+            Case MT.FLASH
+                com_setd.Cmd = Cmmd.ReFl   'by block (64)
                 ' Command 8 reads a 4-byte word, and Adr Mod 4 then picks the byte within it. e.g.
                 ' Adr &H106 reads word &H41 and takes byte 2.
                 com_setd.SizeTx = 4
             Case Else
-                com_setd.Cmd = 13   'by block (64)
+                com_setd.Cmd = Cmmd.ReCa   'by block (64)
                 com_setd.SizeTx = 1
         End Select
         ReDim serial_code(3)
@@ -1735,7 +1735,7 @@ Public Class MainFORM
                 com_setd.Opr = 2
                 Init_retry = 5
             Case Else
-                com_setd.Cmd = 10    'init all memory
+                com_setd.Cmd = RMC.K04    'init all memory
         End Select
 
         byte_data = MakeTx(com_setd)
@@ -1750,7 +1750,7 @@ Public Class MainFORM
                     Case 1
                         com_setd.Cmd = IIf(nvm_status = 2, RMC.K05, RMC.G)
                     Case Else
-                        com_setd.Cmd = 11
+                        com_setd.Cmd = RMC.K05
                 End Select
 
                 byte_data = MakeTx(com_setd)
@@ -1824,7 +1824,7 @@ Public Class MainFORM
 
         Dim byte_data() As Byte
         Dim Retd As st_rcv_data
-        Dim com_setd As New ComDat With {.Retry = 4, .Cmd = 1, .Adr = file_read.capa_addr}
+        Dim com_setd As New ComDat With {.Retry = 4, .Cmd = Cmmd.WeEp, .Adr = file_read.capa_addr}
 
         Dim temporary_data(0) As Byte
         ' Writes one byte, the capa_array entry for the chosen combo row, to capa_addr.
@@ -1890,7 +1890,7 @@ Public Class MainFORM
                         Else
                             ' A failed request with command 21 is retried once as command 18. Any
                             ' other failure leaves the rate unchanged.
-                            If com_setd.Cmd = 21 Then
+                            If com_setd.Cmd = RMC.K11 Then
                                 com_setd.Cmd = 18
                             Else
                                 Exit Do
@@ -1910,7 +1910,7 @@ Public Class MainFORM
                 byte_data = MakeTx(com_setd)
                 Retd = Serial_send(byte_data, com_setd, True)
                 If Retd.status = 2 Then
-                    com_setd.Cmd = 4
+                    com_setd.Cmd = Cmmd.ReEp
                 End If
             Else
                 com_setd.Cmd = 20
@@ -2064,18 +2064,18 @@ Public Class MainFORM
         com_setd.Adr_en = My.Settings.Select_Adr_End
 
         If My.Settings.TrgMem_G = 0 Then
-            avail_expt = 3      'write_data_file
+            avail_expt = MT.NVM      'write_data_file
         ElseIf My.Settings.TrgMem_G = 1 Then
-            avail_expt = 1      'Flight_data_file
+            avail_expt = MT.EEPROM      'Flight_data_file
         ElseIf My.Settings.TrgMem_G = 2 Then
             avail_expt = IIf(My.Settings.TrgMem_I = 0, MT.EEPROM, MT.FLASH)
         Else
             avail_expt = IIf(My.Settings.TrgMem_I = 0, MT.NVM, IIf(My.Settings.TrgMem_I = 1, MT.EEPROM, MT.FLASH))
         End If
 
-        If avail_expt <> 3 Then
+        If avail_expt <> MT.NVM Then
             ' The start is rounded down to a 64-byte boundary, e.g. &H155 becomes &H140. The NVM
-            ' file target (3) keeps the exact start.
+            ' file target keeps the exact start.
             com_setd.Adr_st = (com_setd.Adr_st \ &H40) * &H40
         End If
 
@@ -2087,14 +2087,14 @@ Public Class MainFORM
         End If
 
         Select Case avail_expt
-            Case 1
+            Case MT.EEPROM
                 com_setd.Cmd = 25    'by adr 0x10
                 buffer_size = 16
-            Case 2
-                com_setd.Cmd = 8        'by block (64)
+            Case MT.FLASH
+                com_setd.Cmd = Cmmd.ReFl        'by block (64)
                 buffer_size = 64
             Case Else                   'All memory reading
-                com_setd.Cmd = 13       'expt File
+                com_setd.Cmd = Cmmd.ReCa       'expt File
                 buffer_size = 64
         End Select
         com_setd.SizeTx = buffer_size
@@ -2102,7 +2102,7 @@ Public Class MainFORM
         progress_form.ProgressBar1.Maximum = com_setd.Adr_en
         progress_form.Show()
 
-        If format_chk = True And avail_expt = 2 Then
+        If format_chk = True And avail_expt = MT.FLASH Then
             scsv_data = scsv_data & "$FORMAT,180014" & vbNewLine
             scsv_data = scsv_data & "$PROGRE,01" & vbNewLine
             scsv_data = scsv_data & "$WRT" & vbNewLine
@@ -2125,12 +2125,12 @@ Public Class MainFORM
             ' &H20; the NVM file target reads the exact rest. Fewer than 16 flash bytes left gives
             ' 0 and ends the loop.
             If com_setd.Adr_en - j + 1 < buffer_size Then
-                If avail_expt = 2 Then                  'flash_buffer special size
+                If avail_expt = MT.FLASH Then                  'flash_buffer special size
                     com_setd.SizeTx = ((com_setd.Adr_en - j + 1) \ 16) * 16
-                ElseIf avail_expt = 3 Then               'NVM order other size
+                ElseIf avail_expt = MT.NVM Then               'NVM order other size
                     com_setd.SizeTx = com_setd.Adr_en - j + 1
                 End If
-            ElseIf avail_expt = 3 Then
+            ElseIf avail_expt = MT.NVM Then
                 com_setd.SizeTx = buffer_size
             End If
 
@@ -2147,7 +2147,7 @@ Public Class MainFORM
             ElseIf Retd.status = 2 Then         'TimeOut
                 ' On a timeout the NVM target retries the same address with 16 bytes, then 4.
                 ' After that the block is skipped and the size goes back to 64.
-                If avail_expt = 3 Then          'All memory reading 
+                If avail_expt = MT.NVM Then          'All memory reading 
                     If buffer_size = 16 Then
                         buffer_size = 4
                     ElseIf buffer_size = 64 Then
@@ -2157,11 +2157,11 @@ Public Class MainFORM
                         buffer_size = 64
                         sucs = False 'Stop after sending all commands
                     End If
-                ElseIf avail_expt = 1 And buffer_size = 16 Then
-                    com_setd.Cmd = 4
+                ElseIf avail_expt = MT.EEPROM And buffer_size = 16 Then
+                    com_setd.Cmd = Cmmd.ReEp
                     buffer_size = 1
                     com_setd.SizeTx = 1
-                ElseIf avail_expt = 1 And com_setd.Cmd = 4 Then
+                ElseIf avail_expt = MT.EEPROM And com_setd.Cmd = Cmmd.ReEp Then
                     com_setd.Cmd = 5
                 Else
                     j = j + buffer_size
@@ -2187,7 +2187,7 @@ Public Class MainFORM
                 Next
                 j = j + buffer_size
                 ' After a success the NVM target goes back to full 64-byte blocks.
-                If avail_expt = 3 Then      'NVM order other size
+                If avail_expt = MT.NVM Then      'NVM order other size
                     buffer_size = 64
                 End If
             End If
@@ -2465,7 +2465,7 @@ Public Class MainFORM
 
                     Exit Do
                 Else
-                    If com_setd.Cmd = 21 Then
+                    If com_setd.Cmd = RMC.K11 Then
                         com_setd.Cmd = 18
                     Else
                         MsgBox("Declined Request of change baudrate." & vbLf & "ASB Setter's baudrate not changed.", MsgBoxStyle.Critical)

@@ -85,8 +85,8 @@ Module button_control
             If MainFORM.nvm_status = 2 Then
                 MainFORM.Init_A_button.Enabled = True
                 ' Runs after the file_type assignment above, so nvm_status 2 wins and nvm_type
-                ' ends as 3 even when flash_status is nonzero.
-                file_read.nvm_type = 3
+                ' ends as NVM even when flash_status is nonzero.
+                file_read.nvm_type = MT.NVM
             End If
             If MainFORM.nvm_status <> 0 Then
                 MainFORM.Start_Button.Enabled = True

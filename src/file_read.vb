@@ -117,9 +117,9 @@ Public Module file_read
             Return dat
         End If
         ' Codes up to 100 mean EEPROM and 101-199 mean FLASH, e.g. FORMAT 180014 with PROGRE 02
-        ' gives 102. nvm_type 3 is left unchanged, and nvm_status 2 forces NVM.
+        ' gives 102. An NVM nvm_type is left unchanged, and nvm_status 2 forces NVM.
         If sFle < 200 Then
-            If nvm_type <> 3 Then
+            If nvm_type <> MT.NVM Then
                 nvm_type = IIf(MainFORM.nvm_status = 2, MT.NVM, IIf(sFle > 100, MT.FLASH, MT.EEPROM))
             End If
             file_type = IIf(sFle > 100, MT.FLASH, MT.EEPROM)
@@ -461,7 +461,7 @@ Public Module file_read
             MainFORM.GroupBox4.Visible = True
         End If
 
-        My.Settings.TrgMem_I = IIf(file_type = 2, 1, 0)
+        My.Settings.TrgMem_I = IIf(file_type = MT.FLASH, 1, 0)
         If MainFORM.line_connecting = True And My.Settings.TrgMem_I < SupportFORM.Combo_Target.Items.Count Then
             SupportFORM.Combo_Target.SelectedIndex = My.Settings.TrgMem_I
         End If

@@ -686,9 +686,9 @@ Public Class MainFORM
         Dim baud_reset As Boolean = False
         ' Command numbers indexed by rmc (0 to 7) and passed to MakeTx as Cmd. The poll moves
         ' through this table one entry per reply.
-        Dim byte_data() As Byte = {&H18, &H16, &H17, &H8, &HB, &H17, &H10, &H14}  'cancel, RMC C, RMC D, RMC M , RMC Q, RMC D, RMS A (temporary), RMS U
+        Dim poll_commands() As Byte = {&H18, &H16, &H17, &H8, &HB, &H17, &H10, &H14}  'cancel, RMC C, RMC D, RMC M , RMC Q, RMC D, RMS A (temporary), RMS U
         Dim rcvdata As st_rcv_data
-        Dim tx_com As New ComDat With {.SizeTx = 4, .Cmd = byte_data(rmc), .Opr = 2}
+        Dim tx_com As New ComDat With {.SizeTx = 4, .Cmd = poll_commands(rmc), .Opr = 2}
 
         If SerialPort.IsOpen Then
             Dim buf_count As Integer = SerialPort.BytesToRead
@@ -1002,8 +1002,8 @@ Public Class MainFORM
                 If fMode.HasFlag(Md.fIWC) = True Then
                     If LastMsg.vIco = MessageBoxIcon.Information Then
                         ' Indexed by nvm_type, expected to be 1 to 3.
-                        Dim api_fMode() As String = {"", "EEPROM", "FLASH", "NVM"}
-                        LastMsg.sMsg = "OK!!" & vbLf & file_read.model_name & api_fMode(file_read.nvm_type) & vbLf & "Initialize & Write & Check is completed."
+                        Dim memory_names() As String = {"", "EEPROM", "FLASH", "NVM"}
+                        LastMsg.sMsg = "OK!!" & vbLf & file_read.model_name & memory_names(file_read.nvm_type) & vbLf & "Initialize & Write & Check is completed."
                     End If
                 End If
 

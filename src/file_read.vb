@@ -99,9 +99,9 @@ Public Module file_read
         Dim narr() As String
         Dim sFle As Integer
         Dim msg As String = ""
-        Dim bunshow As Boolean
-        Dim bunCal As Boolean
-        Dim cycketa As Integer
+        Dim made_from_found As Boolean
+        Dim capa_addr_found As Boolean
+        Dim timer_cycle As Integer
 
         ' Must run first: for codes 1000 and up it is the only place nvm_type and file_type get
         ' set.
@@ -158,7 +158,7 @@ Public Module file_read
                         model_name = tmp & " "
                     End If
                     If bufBK.IndexOf("#Made from") >= 0 Then
-                        bunshow = True
+                        made_from_found = True
                     End If
                     '日付を読み込む
                     If bufBK.IndexOf("#DATE:") >= 0 Then
@@ -171,7 +171,7 @@ Public Module file_read
                         tmp = tmp.Replace("#", "")
                         ' Hex: '#ADDR_OF_CAPACITY:0100' gives 256.
                         capa_addr = CInt("&H" & tmp)
-                        bunCal = True
+                        capa_addr_found = True
                     End If
 
                     If line_buff.IndexOf("RegistCapaList") >= 0 Then
@@ -248,16 +248,16 @@ Public Module file_read
                         ' A $TIMER in any state but 1 sets 1; the next one sets 2 or 3 only when
                         ' its OFF/ON matches sFle, else 0. Verify rows are kept only in states 2
                         ' and 3.
-                        If cycketa = 1 Then   'サイクルは１回固定
+                        If timer_cycle = 1 Then   'サイクルは１回固定
                             If sFle = 1001 And line_buff.IndexOf("OFF") >= 0 Then    'スタート待ちをスキップするためOFF待ち
-                                cycketa = 2
+                                timer_cycle = 2
                             ElseIf sFle = 1002 And line_buff.IndexOf("ON") >= 0 Then
-                                cycketa = 3
+                                timer_cycle = 3
                             Else
-                                cycketa = 0  'エラーならば初期化
+                                timer_cycle = 0  'エラーならば初期化
                             End If
                         Else
-                            cycketa = 1  'サイクルは１回固定
+                            timer_cycle = 1  'サイクルは１回固定
                         End If
 
                     ElseIf line_buff.IndexOf("$SUM") >= 0 Then
@@ -319,7 +319,7 @@ Public Module file_read
                                         addr = CInt("&H" & narr(narr.Length - 17)) * 16
                                         ' -1 runs the loop zero times, so rows outside the
                                         ' selected $TIMER section are skipped.
-                                        MAX_1 = IIf(cycketa > 1, 15, -1)
+                                        MAX_1 = IIf(timer_cycle > 1, 15, -1)
                                         top = narr.Length - 16
                                 End Select
 
@@ -436,7 +436,7 @@ Public Module file_read
 
         If Not My.Settings.Ful_or_Smp Then
             ' capa_index > 0 guarantees the item that SelectedIndex 0 needs.
-            If bunCal = True And capa_index > 0 Then	'容量設定あり記載ある場合
+            If capa_addr_found = True And capa_index > 0 Then	'容量設定あり記載ある場合
 
                 '容量グループ表示
                 MainFORM.CapacityGroupBox.Show()
@@ -456,7 +456,7 @@ Public Module file_read
             MainFORM.GroupBox4.Visible = False
         Else
             MainFORM.GroupBox3.Text = "No5. NVM write"
-            MainFORM.IWC.Text = IIf(bunshow, "", "Initialize" & vbLf) & "Write" & vbLf & "Check"
+            MainFORM.IWC.Text = IIf(made_from_found, "", "Initialize" & vbLf) & "Write" & vbLf & "Check"
             MainFORM.GroupBox_No4.Visible = My.Settings.No4_hide_setting
             MainFORM.GroupBox4.Visible = True
         End If
@@ -475,9 +475,9 @@ Public Module file_read
     ''' </summary>
     Function get_fledy_progre(ByVal filename As String) As Integer
         Dim sr As New StreamReader(filename, Encoding.GetEncoding("shift_jis"))
-        Dim fORrmat_type As Integer
-        Dim fLEdy As Integer
-        Dim fTIMEr As Integer
+        Dim format_type As Integer
+        Dim timer_count As Integer
+        Dim timer_code As Integer
         Const isFMT_170020 As Integer = 1
         Const isFMT_180014 As Integer = 2
         Const isFLIGHT_READ As Integer = 3
@@ -512,45 +512,45 @@ Public Module file_read
                 '先頭に#がある行を読み飛ばす
                 If buff.IndexOfAny("#", 0, 1) < 0 Then
                     If buff.IndexOf("$FORMAT,170020") >= 0 Then
-                        fORrmat_type = isFMT_170020
+                        format_type = isFMT_170020
 
                     ElseIf buff.IndexOf("$FORMAT,180014") >= 0 Then
-                        fORrmat_type = isFMT_180014
+                        format_type = isFMT_180014
                     ElseIf buff.IndexOf("$FORMAT,FlightRead") >= 0 Then
-                        fORrmat_type = isFLIGHT_READ
+                        format_type = isFLIGHT_READ
                     ElseIf buff.IndexOf("$FORMAT,Command") >= 0 Then
-                        fORrmat_type = isCOMMAND
+                        format_type = isCOMMAND
                     Else
-                        If fORrmat_type = isFMT_170020 And buff.IndexOf("$PROGRE") >= 0 Then
+                        If format_type = isFMT_170020 And buff.IndexOf("$PROGRE") >= 0 Then
                             sr.Close()
                             ' Counts only after the matching $FORMAT line; a non-numeric value
                             ' throws.
                             Return Integer.Parse(buff.Replace("$PROGRE,", ""))
 
-                        ElseIf fORrmat_type = isFMT_180014 And buff.IndexOf("$PROGRE") >= 0 Then
+                        ElseIf format_type = isFMT_180014 And buff.IndexOf("$PROGRE") >= 0 Then
                             sr.Close()
                             Return Integer.Parse(buff.Replace("$PROGRE,", "")) + 100
 
-                        ElseIf fORrmat_type = isFLIGHT_READ And buff.IndexOf("$PROGRE") >= 0 Then
+                        ElseIf format_type = isFLIGHT_READ And buff.IndexOf("$PROGRE") >= 0 Then
                             sr.Close()
                             Return Integer.Parse(buff.Replace("$PROGRE,", "")) + 200
 
-                        ElseIf fORrmat_type = isCOMMAND And buff.IndexOf("$PROGRE") >= 0 Then
+                        ElseIf format_type = isCOMMAND And buff.IndexOf("$PROGRE") >= 0 Then
                             sr.Close()
                             Return Integer.Parse(buff.Replace("$PROGRE,", "")) + 300
 
                         ElseIf buff.IndexOf("$TIMER,") >= 0 Then
                             ' The first $TIMER only counts; the second gives 1001 for OFF, else
                             ' 1002; a third gives 1003, meaning both memories.
-                            If fLEdy = 1 Then
-                                fTIMEr = 1000 + (IIf(buff.IndexOf("OFF") >= 0, 1, 2))
+                            If timer_count = 1 Then
+                                timer_code = 1000 + (IIf(buff.IndexOf("OFF") >= 0, 1, 2))
                             End If
-                            If fLEdy = 2 Then
-                                fTIMEr = 1003
+                            If timer_count = 2 Then
+                                timer_code = 1003
                             End If
-                            fLEdy = fLEdy + 1
+                            timer_count = timer_count + 1
 
-                        ElseIf buff = "$WRT" And fLEdy = 0 Then
+                        ElseIf buff = "$WRT" And timer_count = 0 Then
                             ' A bare $WRT before any $TIMER marks the file unsupported.
                             sr.Close()
                             Return 0  '現状はサポート外
@@ -562,19 +562,19 @@ Public Module file_read
         End While
 
         sr.Close()
-        If fTIMEr > 1000 Then
-            If fTIMEr = 1003 Then
+        If timer_code > 1000 Then
+            If timer_code = 1003 Then
                 ' Yes gives 1002 (EEPROM side), No gives 1001.
-                fTIMEr = IIf(MsgBox("This file includes EEPROM and FLASH. Would you reflect EEPROM side?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes, 1002, 1001)
+                timer_code = IIf(MsgBox("This file includes EEPROM and FLASH. Would you reflect EEPROM side?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes, 1002, 1001)
             End If
             If MainFORM.nvm_status <> 2 Then
-                nvm_type = IIf(fTIMEr = 1002, MT.EEPROM, MT.FLASH)
+                nvm_type = IIf(timer_code = 1002, MT.EEPROM, MT.FLASH)
                 MainFORM.UPdates.Text = IIf(nvm_type = MT.EEPROM, "EEPROM", "FLASH")
                 file_type = nvm_type
             End If
         End If
         ' 0 when no $PROGRE matched and no second $TIMER was seen.
-        Return fTIMEr
+        Return timer_code
 
     End Function
 
